@@ -65,10 +65,10 @@ Public Class UpdateSetupTests
         Return If(File.Exists(logFile), File.ReadAllText(logFile, Encoding.GetEncoding("Shift_JIS")), "")
     End Function
 
-    Private Sub Put(ByVal file As String, ByVal text As String, ByVal written As DateTime)
-        Directory.CreateDirectory(Path.GetDirectoryName(file))
-        IO.File.WriteAllText(file, text)
-        IO.File.SetLastWriteTime(file, written)
+    Private Sub Put(ByVal fileName As String, ByVal text As String, ByVal written As DateTime)
+        Directory.CreateDirectory(Path.GetDirectoryName(fileName))
+        File.WriteAllText(fileName, text)
+        File.SetLastWriteTime(fileName, written)
     End Sub
 
     <Fact>
