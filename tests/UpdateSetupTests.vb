@@ -112,6 +112,12 @@ Public Class UpdateSetupTests
         File.WriteAllText(Base & "ePAP/a.txt", "source")
         Call New UpdateCheckLogic().UpdateCheck()
         Assert.Equal({"a.txt", "done"}, File.ReadAllLines(Base & "SQL/ran.txt"))
+
+        ' A batch that ends with a non-zero exit code fails the update.
+        File.AppendAllText(Base & "SQL/SQLUpdate.bat", "exit 3" & vbLf)
+        Dim before As String = LogText()
+        Assert.Equal("SQLの更新に失敗しました。終了コード：3", Assert.Throws(Of Exception)(Sub() Call New UpdateCheckLogic().UpdateCheck()).Message)
+        Assert.DoesNotContain("アップデートが完了しました。", LogText().Substring(before.Length))
     End Sub
 
     <Fact>

@@ -27,7 +27,7 @@ Public Class UpdateCheckLogic
 
             '開始処理が終わるまで
             Do
-                ' Polls until the batch exits, with no timeout. The exit code is not checked.
+                ' Polls until the batch exits, with no timeout.
                 If proc.HasExited Then
                     ''開始処理終了
                     Exit Do
@@ -35,6 +35,10 @@ Public Class UpdateCheckLogic
                 '起動待機
                 System.Threading.Thread.Sleep(100)
             Loop
+            ' A non-zero exit code means the SQL update failed.
+            If proc.ExitCode <> 0 Then
+                Throw New Exception("SQLの更新に失敗しました。終了コード：" & proc.ExitCode)
+            End If
 
             UpdateUtil.LogOut("アップデートが完了しました。")
         Catch ex As Exception
