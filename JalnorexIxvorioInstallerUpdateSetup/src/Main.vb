@@ -6,10 +6,9 @@ Public Class Main
     ''' </summary>
     <STAThread()>
     Public Shared Sub Main()
-        Dim result As Integer = 0
         Try
             Dim mainStart As New ePAPUpdateSetup
-            result = mainStart.UpdateSetup()
+            mainStart.UpdateSetup()
         Catch ex As Exception
             UpdateUtil.ShowMessage(ex.Message, title:="住民税取込用データ作成ツールセットアップ")
             UpdateUtil.LogOut("エラーが発生しました。" & vbNewLine & ex.ToString)

@@ -8,7 +8,6 @@ Public Class ePAPUpdateSetup
     ''' exceptions.
     ''' </summary>
     Public Function UpdateSetup() As Integer
-        Dim util As New UpdateUtil
         Try
             ' Only OK starts the update. Cancel or closing the dialog just logs the cancel and
             ' returns.
