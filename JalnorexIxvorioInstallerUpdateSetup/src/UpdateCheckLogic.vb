@@ -90,10 +90,10 @@ Public Class UpdateCheckLogic
 
                         System.IO.File.Copy(copyFileListPath(i), filePath)
                     Else
-                        Dim resetDate As DateTime = System.IO.File.GetLastWriteTime(filePath)
+                        Dim targetDate As DateTime = System.IO.File.GetLastWriteTime(filePath)
                         ' Overwrite only when the source is strictly newer. Equal or older targets
                         ' are kept.
-                        If 0 < DateTime.Compare(System.IO.File.GetLastWriteTime(copyFileListPath(i)), resetDate) Then
+                        If 0 < DateTime.Compare(System.IO.File.GetLastWriteTime(copyFileListPath(i)), targetDate) Then
 
                             ' Clear read-only so the delete cannot fail on a protected target.
                             System.IO.File.SetAttributes(filePath, IO.FileAttributes.Normal)
